@@ -1,0 +1,47 @@
+namespace IxroVex.RAS
+{
+  #region Enumerations
+
+  /// <summary>
+  /// Connection progress values, numbered in the order a dial-up session moves through them.
+  /// </summary>
+  public enum ConnectionStates
+	{
+    #region Public Constants
+
+    OpenPort = 0,
+		PortOpened = 1,
+		ConnectDevice = 2,
+		DeviceConnected = 3,
+		AllDevicesConnected = 4,
+		Authenticate = 5,
+		AuthNotify = 6,
+		AuthRetry = 7,
+		AuthCallback = 8,
+		AuthChangePassword = 9,
+		AuthProject = 10,
+		AuthLinkSpeed = 11,
+		AuthAck = 12,
+		ReAuthenticate = 13,
+		Authenticated = 14,
+		PrepareForCallback = 15,
+		WaitForModemReset = 16,
+		WaitForCallback = 17,
+    Projected = 18,
+
+    /// <summary>
+    /// Values from 0x1000 mark a pause that needs caller input, and values from 0x2000 mark the
+    /// final state.
+    /// </summary>
+    Interactive = 0x1000,
+    RetryAuthentication = 0x1001,
+    CallbackSetByCaller = 0x1002,
+    PasswordExpired = 0x1003,
+    Connected = 0x2000,
+    Disconnected = 0x2001
+
+    #endregion
+  }
+
+  #endregion
+}
