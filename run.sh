@@ -25,7 +25,7 @@ setup() {
   fi
 }
 
-build() {
+build_native() {
   setup
   mkdir -p "$NATIVE"
   if [ -d stubs/coredll ]; then
@@ -36,6 +36,10 @@ build() {
     gcc -shared -fPIC -O2 -o "$NATIVE/libPtxPinvokeSdk.so" stubs/PtxPinvokeSdk/*.c
     ln -sf libPtxPinvokeSdk.so "$NATIVE/libPtxSdkCommon.so"
   fi
+}
+
+build() {
+  build_native
   dotnet build -nologo -v q 001_IxroVex/tests
   dotnet build -nologo -v q 002_GALBERA/tests
   [ ! -d 001_IxroVex/example ] || dotnet build -nologo -v q 001_IxroVex/example
@@ -70,8 +74,28 @@ run_tests() {
   return $rc
 }
 
+# Starts GALBERA in build/run with the GPS receiver stand-in on COM1 and the map site stand-in
+# as its HTTP proxy.
+start() {
+  build_native
+  dotnet build -nologo -v q 002_GALBERA/src
+  local run=$OUT/run
+  mkdir -p "$run"
+  export COM1=$run/gps-com1 COREDLL_POWER=${COREDLL_POWER:-/tmp/coredll-power}
+  export http_proxy=http://127.0.0.1:${MAP_PORT:-8089}
+  stubs/gps-receiver "$COM1" stubs/gps-track.nmea &
+  local gps=$!
+  stubs/mapserver --port "${MAP_PORT:-8089}" &
+  local map=$!
+  trap "kill $gps $map 2>/dev/null" EXIT
+  cd "$run"
+  local exe=$ROOT/002_GALBERA/src/bin/Debug/net48/GALBERA.exe
+  if [ -n "${DISPLAY:-}" ]; then mono "$exe"; else xvfb-run -a -s "-screen 0 1024x768x24" mono "$exe"; fi
+}
+
 case "${1:-test}" in
   test) run_tests ;;
   build) build ;;
+  start) start ;;
   *) echo "usage: $0 test|build|start|example" >&2; exit 2 ;;
 esac

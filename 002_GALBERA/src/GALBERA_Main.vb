@@ -840,7 +840,7 @@ Public Class GALBERA_Main
 
     Private Sub mnuOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOptions.Click
         Dim oOptions As New fGALBERA_Options(Me.moOptions)
-        If oOptions.ShowDialog = Windows.Forms.DialogResult.OK Then
+        If oOptions.ShowDialog = System.Windows.Forms.DialogResult.OK Then
             ' The export is restarted only when the export type changes.
             If Me.penuCurrentExportType <> Me.moOptions.penuExportType Then
                 ExportStop()

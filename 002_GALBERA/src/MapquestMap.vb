@@ -147,7 +147,7 @@ Public Class MapquestMap
             End If
 
             nEndPos = InStr(nPos, sSearchData, """", CompareMethod.Binary)
-            sBinaryData = sSearchData.Substring(nPos - 1, nEndPos - nPos + 1)
+            sBinaryData = sSearchData.Substring(nPos - 1, nEndPos - nPos)
 
             '#--Retrieve binary data of the map
             '#--create new WebRequest of this map.gif

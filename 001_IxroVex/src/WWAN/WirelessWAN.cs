@@ -374,7 +374,7 @@ namespace IxroVex.WWAN
 
 			// Room for at most 20 providers. ProviderListSize carries this size in bytes, not as a
 			// count, so native knows the capacity.
-			int arrayBufferSize = 20 * Marshalling.Sizeof(new ProviderInternal());
+			int arrayBufferSize = 20 * Marshalling.Sizeof(new RegProviderInternal());
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
 			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
@@ -396,7 +396,7 @@ namespace IxroVex.WWAN
 			providerListInternal = (ProviderListInternal)Marshalling.ByteToStruct(providerListBytes, typeof(ProviderListInternal));
 			// The whole buffer is converted, giving 20 entries. Only the first ProviderCount of
 			// them are copied out below.
-			ProviderInternal[] providersInternal = (ProviderInternal[]) Marshalling.ByteToStructArray(providerBytes, typeof(ProviderInternal));
+			RegProviderInternal[] providersInternal = (RegProviderInternal[]) Marshalling.ByteToStructArray(providerBytes, typeof(RegProviderInternal));
 
 			// ProviderCount comes from native and must not exceed 20, the number of entries in
 			// providersInternal.

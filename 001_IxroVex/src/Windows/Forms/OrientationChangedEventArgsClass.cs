@@ -1,0 +1,19 @@
+#region Namespaces
+
+using System;
+
+#endregion
+
+namespace IxroVex.Windows.Forms
+{
+  #region Nested Types
+
+  /// <summary>
+  /// Passed with each screen orientation change; it carries no data. (OrientationChangedEventArgs.cs holds its delegate.)
+  /// </summary>
+  public class OrientationChangedEventArgs : EventArgs
+  {
+  }
+
+  #endregion
+}
