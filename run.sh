@@ -97,5 +97,6 @@ case "${1:-test}" in
   test) run_tests ;;
   build) build ;;
   start) start ;;
+  example) build; mono 001_IxroVex/example/bin/Debug/net48/IxroVex.Example.exe "${2:-1234}" "${3:-Hello from the field}" ;;
   *) echo "usage: $0 test|build|start|example" >&2; exit 2 ;;
 esac

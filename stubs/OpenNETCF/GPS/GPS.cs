@@ -14,8 +14,8 @@ using System.Threading;
 namespace OpenNETCF.IO.Serial.GPS
 {
   /// <summary>
-  /// A GPS receiver on a serial port. Events are raised on the reader thread, except Stopping,
-  /// which Stop raises on its caller's thread.
+  /// A GPS receiver on a serial port. Events are raised on the reader thread, except those that
+  /// Stop raises on its caller's thread: Stopping, and Stopped when the reader has already ended.
   /// </summary>
   public class GPS
   {
