@@ -171,6 +171,11 @@ Public Class Harness
         Form = Nothing
         If Receiver IsNot Nothing AndAlso Not Receiver.HasExited Then Receiver.Kill()
         Pump(100)
+        Environment.CurrentDirectory = Path.GetTempPath()
+        Try
+            Directory.Delete(WorkDir, True)
+        Catch ex As IOException
+        End Try
     End Sub
 
 End Class
