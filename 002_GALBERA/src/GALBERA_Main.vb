@@ -920,11 +920,11 @@ Public Class GALBERA_Main
 
         Me.pnDebug.Left = 0
         Me.pnDebug.Top = Me.pnGPSControls.Top + Me.pnGPSControls.Height
-        Me.pnDebug.Width = Me.Width - 2 * Me.pnDebug.Left
+        Me.pnDebug.Width = Me.ClientSize.Width - 2 * Me.pnDebug.Left
         If GeneralLib.IsWinCE() Then
             Me.pnDebug.Height = Me.Height - Me.pnDebug.Top - 25
         Else
-            Me.pnDebug.Height = Me.Height - Me.pnDebug.Top
+            Me.pnDebug.Height = Me.ClientSize.Height - Me.pnDebug.Top
         End If
 
 

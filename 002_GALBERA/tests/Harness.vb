@@ -16,7 +16,7 @@ Public Class Harness
     Public Receiver As Process
     Public ReceiverLines As New List(Of String)
 
-    Private Shared Function FindRoot() As String
+    Public Shared Function FindRoot() As String
         Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
         Do Until Directory.Exists(Path.Combine(sDir, "stubs"))
             sDir = Path.GetDirectoryName(sDir.TrimEnd(Path.DirectorySeparatorChar))

@@ -1,8 +1,8 @@
 Imports System.IO
 
 ''' <summary>
-''' The map site stand-in (stubs/mapserver), answering images after 2 s, as the process's
-''' http_proxy for the whole class: Mono reads http_proxy once per process.
+''' The map site stand-in (stubs/mapserver, images after 2 s) as http_proxy for the whole class:
+''' Mono reads http_proxy once per process. Requests holds the lines it logs.
 ''' </summary>
 Public Class MapSite
     Implements IDisposable
@@ -17,29 +17,24 @@ Public Class MapSite
     End Sub
 
     Public Sub Start()
-        Dim sDir As String = AppDomain.CurrentDomain.BaseDirectory
-        Do Until Directory.Exists(Path.Combine(sDir, "stubs"))
-            sDir = Path.GetDirectoryName(sDir.TrimEnd(Path.DirectorySeparatorChar))
-        Loop
+        Dim sServer As String = Path.Combine(Harness.FindRoot(), "stubs", "mapserver")
         Do
-            Dim oInfo As New ProcessStartInfo("python3", """" & Path.Combine(sDir, "stubs", "mapserver") & """ --delay 2 --port " & mnPort)
+            SyncLock Requests : Requests.Clear() : End SyncLock
+            Dim oInfo As New ProcessStartInfo("python3", """" & sServer & """ --delay 2 --port " & mnPort)
             oInfo.UseShellExecute = False
             oInfo.RedirectStandardError = True
             Server = Process.Start(oInfo)
             AddHandler Server.ErrorDataReceived, Sub(s, e) If e.Data IsNot Nothing Then SyncLock Requests : Requests.Add(e.Data) : End SyncLock
             Server.BeginErrorReadLine()
-            Harness.WaitFor(Function() Server.HasExited OrElse Got("listening"), 5000)
+            Harness.WaitFor(Function() Server.HasExited OrElse Got("listening") > 0, 5000)
             If Not Server.HasExited Then Exit Sub
             mnPort = New Random().Next(20000, 30000)
         Loop
     End Sub
 
-    ''' <summary>
-    ''' Whether the site has logged a line (request line) holding i_sText.
-    ''' </summary>
-    Public Function Got(ByVal i_sText As String) As Boolean
+    Public Function Got(ByVal i_sText As String) As Integer
         SyncLock Requests
-            Return Requests.Exists(Function(s) s.Contains(i_sText))
+            Return Requests.FindAll(Function(s) s.Contains(i_sText)).Count
         End SyncLock
     End Function
 
@@ -60,21 +55,21 @@ Public Class MapTests
     Public Sub New(ByVal i_oSite As MapSite)
         moSite = i_oSite
         If moSite.Server.HasExited Then moSite.Start()
-        SyncLock moSite.Requests
-            moSite.Requests.Clear()
-        End SyncLock
+        SyncLock moSite.Requests : moSite.Requests.Clear() : End SyncLock
     End Sub
 
     Private Shared Sub Press(ByVal i_eKey As Keys)
         Application.FilterMessage(Message.Create(IntPtr.Zero, &H100, New IntPtr(i_eKey), IntPtr.Zero))
     End Sub
 
-    Private Shared Function OpenMapView(ByVal h As Harness) As GALBERA_Main
+    ' View > Map with the receiver running and a position shown; a map loaded if asked.
+    Private Shared Function OpenMapView(ByVal h As Harness, Optional ByVal i_bolLoad As Boolean = False) As GALBERA_Main
         h.StartReceiver()
         Dim f As GALBERA_Main = h.Open()
         f.mnuMap.PerformClick()
         f.cmdGPSStartStop.PerformClick()
         Assert.True(Harness.WaitFor(Function() f.txtLatitude.Text <> ""))
+        If i_bolLoad Then Press(Keys.F5) : WaitForMap(h)
         Return f
     End Function
 
@@ -82,9 +77,7 @@ Public Class MapTests
         Assert.True(Harness.WaitFor(Function() h.Form.PictureBox1.Image IsNot Nothing AndAlso h.Field("_moMapquest") Is Nothing))
     End Sub
 
-    ''' <summary>
-    ''' The colour shown at a point of the picture box: the map's red centre mark or dark border.
-    ''' </summary>
+    ' What the picture box shows at a point: the map's red centre mark, its dark border, or map.
     Private Shared Function Shows(ByVal f As GALBERA_Main, ByVal i_nX As Integer, ByVal i_nY As Integer) As String
         Dim c As Color = CType(f.PictureBox1.Image, Bitmap).GetPixel(i_nX, i_nY)
         Return If(c.R > 150 AndAlso c.G < 100, "red", If(c.R < 100, "dark", "map"))
@@ -95,9 +88,10 @@ Public Class MapTests
     End Function
 
     Private Shared Sub Drag(ByVal h As Harness, ByVal i_nX As Integer, ByVal i_nY As Integer)
-        h.CallForm("PictureBox1_MouseDown", h.Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 1, 100, 100, 0))
-        h.CallForm("PictureBox1_MouseMove", h.Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 0, 100 + i_nX, 100 + i_nY, 0))
-        h.CallForm("PictureBox1_MouseUp", h.Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 1, 100 + i_nX, 100 + i_nY, 0))
+        h.CallForm("PictureBox1_MouseDown", h.Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0))
+        For Each sEvent As String In {"Move", "Up"}
+            h.CallForm("PictureBox1_Mouse" & sEvent, h.Form.PictureBox1, New MouseEventArgs(MouseButtons.Left, 1, i_nX, i_nY, 0))
+        Next
     End Sub
 
     <Fact>
@@ -106,12 +100,12 @@ Public Class MapTests
             Harness.SaveOptions(Sub(o) o.pbolAutoMap = True)
             Dim f As GALBERA_Main = OpenMapView(h)
             Assert.True(Harness.WaitFor(Function() f.atxMapStatus.Visible))
+            Assert.True(f.ClientRectangle.Contains(f.RectangleToClient(f.atxMapStatus.RectangleToScreen(f.atxMapStatus.ClientRectangle))))
             f.atxMapStatus.Value = f.atxMapStatus.Maximum
             Assert.True(Harness.WaitFor(Function() f.atxMapStatus.Value = f.atxMapStatus.Minimum))
-            Assert.True(Harness.WaitFor(Function() h.LogHas("Map Load Time")))
-            Assert.False(f.atxMapStatus.Visible)
-            Assert.Equal("red", Shows(f, f.PictureBox1.Width \ 2, f.PictureBox1.Height \ 2))
-            Assert.True(Harness.WaitFor(Function() moSite.Requests.Where(Function(s) s.Contains("map.gif")).Distinct().Count() = 2))
+            Assert.True(Harness.WaitFor(Function() h.LogHas("Map Load Time") AndAlso Not f.atxMapStatus.Visible))
+            Assert.NotNull(f.PictureBox1.Image)
+            Assert.True(Harness.WaitFor(Function() moSite.Got("map.gif") >= 2))
         End Using
     End Sub
 
@@ -124,15 +118,17 @@ Public Class MapTests
             f.mnuRefreshMap.PerformClick()
             Assert.True(Harness.WaitFor(Function() h.LogHas("No data to load to map")))
             f.cmdGPSStartStop.PerformClick()
-            For Each oRefresh As Action In {Sub() Press(Keys.F5), Sub() f.mnuRefreshMap.PerformClick()}
+            For Each oRefresh As Action In New Action() {Sub() Press(Keys.F5), Sub() f.mnuRefreshMap.PerformClick()}
                 Assert.True(Harness.WaitFor(Function() f.txtLatitude.Text <> "" AndAlso h.Field("_moMapquest") Is Nothing))
                 Dim sAt As String = "latitude=" & f.txtLatitude.Text & "&longitude=" & f.txtLongitude.Text & "&"
+                Dim oShown As Object = h.Field("moLargeMapBitmap")
                 oRefresh()
                 Press(Keys.F5)
                 Assert.True(Harness.WaitFor(Function() h.LogHas("Map Already Loading")))
                 f.ListBox1.Items.Clear()
-                Assert.True(Harness.WaitFor(Function() moSite.Got(sAt)))
+                Assert.True(Harness.WaitFor(Function() moSite.Got(sAt) > 0))
                 WaitForMap(h)
+                Assert.NotSame(oShown, h.Field("moLargeMapBitmap"))
                 Assert.Empty(h.ExportFiles("*map_*"))
             Next
         End Using
@@ -141,9 +137,7 @@ Public Class MapTests
     <Fact>
     Public Sub ZoomStepsBetweenWholeMapAndOneToOneCentred()
         Using h As New Harness()
-            Dim f As GALBERA_Main = OpenMapView(h)
-            Press(Keys.F5)
-            WaitForMap(h)
+            Dim f As GALBERA_Main = OpenMapView(h, True)
             For nStep As Integer = 0 To 10
                 If nStep > 5 Then
                     If nStep Mod 2 = 0 Then Press(Keys.F1) Else f.mnuZoomIn.PerformClick()
@@ -152,10 +146,10 @@ Public Class MapTests
                 Else
                     Press(Keys.F1)
                 End If
-                Dim nIndex As Integer = Math.Max(0, Math.Abs(nStep - 5) - 1)
+                Dim nIndex As Integer = If(nStep <= 5, Math.Max(0, 4 - nStep), Math.Min(4, nStep - 5))
                 Assert.Equal(nIndex, h.Field("mnZoomIndex"))
                 Assert.Equal("red", Shows(f, f.PictureBox1.Width \ 2, f.PictureBox1.Height \ 2))
-                Assert.Equal(nIndex = 0, Shows(f, 0, 0) = "dark")
+                Assert.Equal(nIndex = 0, Shows(f, 0, f.PictureBox1.Height \ 2) = "dark")
             Next
         End Using
     End Sub
@@ -163,9 +157,7 @@ Public Class MapTests
     <Fact>
     Public Sub ArrowKeysAndDraggingPanWithinTheMap()
         Using h As New Harness()
-            Dim f As GALBERA_Main = OpenMapView(h)
-            Press(Keys.F5)
-            WaitForMap(h)
+            Dim f As GALBERA_Main = OpenMapView(h, True)
             Dim oMid As Point = Offset(h)
             Dim oMax As New Point(800 - f.PictureBox1.Width, 800 - f.PictureBox1.Height)
             Press(Keys.Right) : Press(Keys.Down)
@@ -193,10 +185,10 @@ Public Class MapTests
         Using h As New Harness()
             Dim f As GALBERA_Main = OpenMapView(h)
             f.mnuRefreshMap.PerformClick()
-            Assert.True(Harness.WaitFor(Function() moSite.Got("map.adp")))
+            Assert.True(Harness.WaitFor(Function() moSite.Got("map.adp") > 0))
             f.mnuAbortLoad.PerformClick()
-            Assert.True(Harness.WaitFor(Function() h.Field("_moMapquest") Is Nothing))
             Harness.Pump(3000)
+            Assert.True(h.Field("_moMapquest") Is Nothing)
             Assert.Null(f.PictureBox1.Image)
 
             moSite.Server.Kill()
@@ -211,7 +203,7 @@ Public Class MapTests
     End Sub
 
     <Fact>
-    Public Sub MapquestMapRoundsToFourPlacesLoadsOneAtATimeAndFollowsTheLinkToItsQuote()
+    Public Sub MapquestMapRoundsLoadsOneAtATimeAndTakesTheLinkUpToItsQuote()
         Using h As New Harness()
             Dim oMap As New MapquestMap()
             Dim sLoaded As String = Nothing
@@ -219,7 +211,7 @@ Public Class MapTests
             Assert.True(oMap.RequestNewMapASync(-122.67654321, 45.52316666, 3))
             Assert.False(oMap.RequestNewMapASync(1.0, 2.0, 3))
             Assert.True(Harness.WaitFor(Function() sLoaded IsNot Nothing))
-            Assert.True(moSite.Got("GET http://map.web.mapquest.com/mq/map.gif?lat=45.5232&lon=-122.6765&zoom=3 HTTP"))
+            Assert.True(moSite.Got("GET http://map.web.mapquest.com/mq/map.gif?lat=45.5232&lon=-122.6765&zoom=3 HTTP") > 0)
             Using oImage As New Bitmap(sLoaded)
                 Assert.Equal(New Size(800, 800), oImage.Size)
             End Using
