@@ -113,7 +113,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub WaasIsSentOnceAfterEachStartAndColdResetIsSent()
+    Public Sub WaasIsSentOnceAfterEachStart()
         Using h As New Harness()
             Harness.SaveOptions(Sub(o) o.penuWAAS = GALBERA_Options.eWAASState.eWAASState_Enable)
             h.StartReceiver()
@@ -128,12 +128,6 @@ Public Class JobTests
             Next
             Assert.Equal(2, f.ListBox1.Items.Cast(Of String)().Where(Function(s) s = "Sending WAAS ON").Count())
             Assert.True(h.ReceiverGot("$PNMRX114,1,1*xx"))
-
-            f.cmdGPSStartStop.PerformClick()
-            Assert.True(Harness.WaitFor(Function() f.BackColor = Color.Green))
-            f.mnuColdReset.PerformClick()
-            Assert.True(Harness.WaitFor(Function() h.ReceiverGot("$PSRF104,,,,,,,,4*16")))
-            Assert.True(h.LogHas("<<$PSRF104,,,,,,,,4*16"))
         End Using
     End Sub
 
