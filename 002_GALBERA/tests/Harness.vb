@@ -103,16 +103,23 @@ Public Class Harness
         Return GetType(GALBERA_Main).GetField(i_sName, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(Form)
     End Function
 
-    Public Function LogHas(ByVal i_sText As String) As Boolean
-        For Each oItem As Object In Form.ListBox1.Items
-            If CStr(oItem).Contains(i_sText) Then Return True
-        Next
-        Return False
+    ''' <summary>
+    ''' The GPS log's entries, newest first.
+    ''' </summary>
+    Public Function Log() As List(Of String)
+        Return Form.ListBox1.Items.Cast(Of String)().ToList()
     End Function
 
-    Public Function ReceiverGot(ByVal i_sLine As String) As Boolean
+    Public Function LogHas(ByVal i_sText As String) As Boolean
+        Return Log().Exists(Function(s) s.Contains(i_sText))
+    End Function
+
+    ''' <summary>
+    ''' How often the receiver stand-in has printed i_sLine, i.e. been sent it.
+    ''' </summary>
+    Public Function ReceiverCount(ByVal i_sLine As String) As Integer
         SyncLock ReceiverLines
-            Return ReceiverLines.Contains(i_sLine)
+            Return ReceiverLines.FindAll(Function(s) s = i_sLine).Count
         End SyncLock
     End Function
 

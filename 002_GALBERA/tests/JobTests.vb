@@ -27,7 +27,7 @@ Public Class JobTests
             f.cmdGPSStartStop.PerformClick()
             Assert.Equal("Stop", f.cmdGPSStartStop.Text)
             Assert.Equal(Color.Blue, f.BackColor)
-            Assert.True(Harness.WaitFor(Function() f.BackColor = Color.Yellow), "yellow " & String.Join("|", f.ListBox1.Items.Cast(Of String)()))
+            Assert.True(Harness.WaitFor(Function() f.BackColor = Color.Yellow))
             Assert.True(Harness.WaitFor(Function() f.BackColor = Color.Green), "green")
             f.cmdGPSStartStop.PerformClick()
             Assert.True(Harness.WaitFor(Function() f.cmdGPSStartStop.Text = "Start"), "start " & f.cmdGPSStartStop.Text)
@@ -72,7 +72,7 @@ Public Class JobTests
             Dim f As GALBERA_Main = h.Open()
             f.cmdGPSStartStop.PerformClick()
             Assert.True(Harness.WaitFor(Function() h.LogHas("$GPGGA")))
-            Dim oItems As List(Of String) = f.ListBox1.Items.Cast(Of String)().ToList()
+            Dim oItems As List(Of String) = h.Log()
             Dim nRunning As Integer = oItems.IndexOf("GpsCommState:Running")
             Assert.True(nRunning < oItems.IndexOf("GpsCommState:Opening"))
             Assert.True(oItems.FindIndex(Function(s) s.StartsWith("$GP")) < nRunning)
@@ -124,10 +124,10 @@ Public Class JobTests
                 Harness.Pump(2500)
                 f.cmdGPSStartStop.PerformClick()
                 Assert.True(Harness.WaitFor(Function() f.cmdGPSStartStop.Text = "Start"))
-                Assert.True(Harness.WaitFor(Function() h.ReceiverLines.Where(Function(s) s = "$PSRF151,01*0f").Count() = nStart))
+                Assert.True(Harness.WaitFor(Function() h.ReceiverCount("$PSRF151,01*0f") = nStart))
             Next
-            Assert.Equal(2, f.ListBox1.Items.Cast(Of String)().Where(Function(s) s = "Sending WAAS ON").Count())
-            Assert.True(h.ReceiverGot("$PNMRX114,1,1*xx"))
+            Assert.Equal(2, h.Log().FindAll(Function(s) s = "Sending WAAS ON").Count)
+            Assert.True(h.ReceiverCount("$PNMRX114,1,1*xx") > 0)
         End Using
     End Sub
 
@@ -236,11 +236,11 @@ Public Class JobTests
             End Using
             ' The wake-up handler stops, counts down and starts again within one UI call.
             Assert.True(Harness.WaitFor(Function() h.LogHas("Restarting:1000")))
-            Dim oLog As List(Of String) = f.ListBox1.Items.Cast(Of String)().ToList()
+            Dim oLog As List(Of String) = h.Log()
             Assert.True(oLog.IndexOf("Restarting:1000") < oLog.IndexOf("Restarting:2000"))
             Assert.True(oLog.IndexOf("Restarting:2000") < oLog.IndexOf("GpsCommState:Stopped"))
             Assert.True(Harness.WaitFor(Function() f.cmdGPSStartStop.Text = "Stop" AndAlso f.BackColor = Color.Green))
-            Assert.Equal(2, f.ListBox1.Items.Cast(Of String)().Where(Function(s) s = "GpsCommState:Running").Count())
+            Assert.Equal(2, h.Log().FindAll(Function(s) s = "GpsCommState:Running").Count)
         End Using
     End Sub
 

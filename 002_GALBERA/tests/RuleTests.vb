@@ -96,12 +96,12 @@ Public Class RuleTests
                                     o.penuExportType = GALBERA_Options.eExportType.eExportType_TCP
                                     o.pnExportPort = 9
                                 End Sub)
-            Dim f As GALBERA_Main = h.Open()
+            h.Open()
             h.CallForm("ExportStart")
             Export(h, 1D)
             Export(h, 2D)
             Harness.Pump(100)
-            Assert.Equal(2, f.ListBox1.Items.Cast(Of String)().Where(Function(s) s.StartsWith("Could not connect to 127.0.0.1:9")).Count())
+            Assert.Equal(2, h.Log().FindAll(Function(s) s.StartsWith("Could not connect to 127.0.0.1:9")).Count)
         End Using
     End Sub
 
