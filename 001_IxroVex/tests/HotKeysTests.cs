@@ -10,7 +10,7 @@ public class HotKeysTests
   private const int WM_KEYUP = 0x0101;
 
   [Fact]
-  public void RaisesKeyDownOfRegisteredKeysOnlyAndLetsMessagesGoOn()
+  public void RaisesAndTakesKeyDownOfRegisteredKeysOnlyAndLetsOtherMessagesGoOn()
   {
     var hotKeys = new HotKeys();
     var pressed = new List<int>();
@@ -18,12 +18,12 @@ public class HotKeysTests
     hotKeys.Register(Keys.F1);
     hotKeys.Register(Keys.Up);
 
-    Assert.False(Send(WM_KEYDOWN, Keys.F1));
-    Send(WM_KEYDOWN, Keys.F3);
-    Send(WM_KEYUP, Keys.Up);
-    Send(WM_KEYDOWN, Keys.Up);
+    Assert.True(Send(WM_KEYDOWN, Keys.F1));
+    Assert.False(Send(WM_KEYDOWN, Keys.F3));
+    Assert.False(Send(WM_KEYUP, Keys.Up));
+    Assert.True(Send(WM_KEYDOWN, Keys.Up));
     hotKeys.UnRegister(Keys.F1);
-    Send(WM_KEYDOWN, Keys.F1);
+    Assert.False(Send(WM_KEYDOWN, Keys.F1));
 
     Assert.Equal(new[] { (int)Keys.F1, (int)Keys.Up }, pressed);
   }

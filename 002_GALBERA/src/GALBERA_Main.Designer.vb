@@ -494,6 +494,7 @@ Partial Class GALBERA_Main
         'lblSatNum5
         '
         Me.lblSatNum5.Location = New System.Drawing.Point(102, 106)
+        Me.lblSatNum5.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum5.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum5.Text = "XX"
         '
@@ -506,6 +507,7 @@ Partial Class GALBERA_Main
         'lblSatNum10
         '
         Me.lblSatNum10.Location = New System.Drawing.Point(218, 106)
+        Me.lblSatNum10.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum10.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum10.Text = "XX"
         '
@@ -518,6 +520,7 @@ Partial Class GALBERA_Main
         'lblSatNum9
         '
         Me.lblSatNum9.Location = New System.Drawing.Point(194, 106)
+        Me.lblSatNum9.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum9.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum9.Text = "XX"
         '
@@ -530,6 +533,7 @@ Partial Class GALBERA_Main
         'lblSatNum8
         '
         Me.lblSatNum8.Location = New System.Drawing.Point(172, 106)
+        Me.lblSatNum8.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum8.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum8.Text = "XX"
         '
@@ -542,6 +546,7 @@ Partial Class GALBERA_Main
         'lblSatNum7
         '
         Me.lblSatNum7.Location = New System.Drawing.Point(148, 106)
+        Me.lblSatNum7.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum7.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum7.Text = "XX"
         '
@@ -554,6 +559,7 @@ Partial Class GALBERA_Main
         'lblSatNum2
         '
         Me.lblSatNum2.Location = New System.Drawing.Point(34, 106)
+        Me.lblSatNum2.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum2.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum2.Text = "XX"
         '
@@ -566,6 +572,7 @@ Partial Class GALBERA_Main
         'lblSatNum3
         '
         Me.lblSatNum3.Location = New System.Drawing.Point(56, 106)
+        Me.lblSatNum3.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum3.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum3.Text = "XX"
         '
@@ -578,6 +585,7 @@ Partial Class GALBERA_Main
         'lblSatNum4
         '
         Me.lblSatNum4.Location = New System.Drawing.Point(80, 106)
+        Me.lblSatNum4.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum4.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum4.Text = "XX"
         '
@@ -590,6 +598,7 @@ Partial Class GALBERA_Main
         'lblSatNum6
         '
         Me.lblSatNum6.Location = New System.Drawing.Point(126, 106)
+        Me.lblSatNum6.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum6.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum6.Text = "XX"
         '
@@ -602,6 +611,7 @@ Partial Class GALBERA_Main
         'lblSatNum1
         '
         Me.lblSatNum1.Location = New System.Drawing.Point(10, 106)
+        Me.lblSatNum1.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
         Me.lblSatNum1.Size = New System.Drawing.Size(20, 16)
         Me.lblSatNum1.Text = "XX"
         '

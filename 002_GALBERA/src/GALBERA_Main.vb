@@ -1177,8 +1177,6 @@ Public Class GALBERA_Main
     Private Sub moMapquest_MapLoadError(ByVal sError As String) Handles moMapquest.MapLoadError
         Dim updateDebug As New EventHandler(AddressOf AddDebug)
         If moInvoker IsNot Nothing Then moInvoker.Invoke(updateDebug, Me, New UpdateDebug("Error:" & sError))
-        ' Clearing the request allows a new map to be requested after a failure.
-        moMapquest = Nothing
     End Sub
     Private Sub moMapquest_MapRetrieveStart() Handles moMapquest.MapRetrieveStart
         Dim mapStart As New EventHandler(AddressOf EventMapRetrieveStart)
@@ -1311,6 +1309,7 @@ Public Class GALBERA_Main
         mnOffsetY = CInt((i_oLargeBitmap.Height - mdZoomDeltaY * (kMaxZoomIndex - mnZoomIndex) - PictureBox1.Height) / 2)
     End Sub
     Private Sub ResetOffsets()
+        If Me.moLargeMapBitmap Is Nothing Then Exit Sub
         ResetOffsets(Me.moLargeMapBitmap)
     End Sub
     Private Sub ZoomIn()

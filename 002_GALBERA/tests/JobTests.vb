@@ -98,6 +98,11 @@ Public Class JobTests
             Assert.Equal("26", f.lblSatNum10.Text)
             Assert.Equal("14", f.lblSatSNR1.Text)
             Assert.True(f.pnStrength1.Height > 1)
+            For nSat As Integer = 1 To 10
+                Dim oNum As Label = h.Field("_lblSatNum" & nSat)
+                Assert.InRange(f.pnSatalite.ClientSize.Height - oNum.Bottom, 0, oNum.Height)
+            Next
+            Assert.InRange(f.lblSatSNR1.Top, 0, f.pnSatalite.ClientSize.Height - f.lblSatSNR1.Height)
             f.cmdSatMinus.PerformClick()
             Assert.Equal("5", f.lblSatNum1.Text)
             Assert.Equal("27", f.lblSatNum10.Text)
@@ -165,13 +170,22 @@ Public Class JobTests
             Assert.Contains("<Placemark>", sKml)
             Assert.EndsWith("</Document>" & Environment.NewLine & "</kml>" & Environment.NewLine, sKml)
 
-            Dim oAccept = oListener.AcceptTcpClientAsync()
-            Assert.True(Harness.WaitFor(Function() oAccept.IsCompleted))
-            Dim oReader As New StreamReader(oAccept.Result.GetStream())
-            Dim oLine = oReader.ReadLineAsync()
-            Assert.True(Harness.WaitFor(Function() oLine.IsCompleted))
-            Assert.Matches("^\d{14},-?122\.\d+,45\.\d+,[\d.]+$", oLine.Result)
-            oListener.Stop()
+            ' The listener goes away and comes back on the same port: the export connects again.
+            For nListen As Integer = 1 To 2
+                Dim oAccept = oListener.AcceptTcpClientAsync()
+                Assert.True(Harness.WaitFor(Function() oAccept.IsCompleted))
+                Dim oLine = New StreamReader(oAccept.Result.GetStream()).ReadLineAsync()
+                Assert.True(Harness.WaitFor(Function() oLine.IsCompleted))
+                Assert.Matches("^\d{14},-?122\.\d+,45\.\d+,[\d.]+$", oLine.Result)
+                oAccept.Result.Close()
+                oListener.Stop()
+                If nListen = 1 Then
+                    Assert.True(Harness.WaitFor(Function() h.LogHas("ERR:")))
+                    oListener = New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, nPort)
+                    oListener.Server.SetSocketOption(System.Net.Sockets.SocketOptionLevel.Socket, System.Net.Sockets.SocketOptionName.ReuseAddress, True)
+                    oListener.Start()
+                End If
+            Next
         End Using
     End Sub
 

@@ -137,7 +137,11 @@ Public Class MapTests
     <Fact>
     Public Sub ZoomStepsBetweenWholeMapAndOneToOneCentred()
         Using h As New Harness()
-            Dim f As GALBERA_Main = OpenMapView(h, True)
+            Dim f As GALBERA_Main = OpenMapView(h)
+            Press(Keys.F3)
+            Assert.Equal(3, h.Field("mnZoomIndex"))
+            Press(Keys.F5) : WaitForMap(h)
+            Assert.Equal("red", Shows(f, f.PictureBox1.Width \ 2, f.PictureBox1.Height \ 2))
             For nStep As Integer = 0 To 10
                 If nStep > 5 Then
                     If nStep Mod 2 = 0 Then Press(Keys.F1) Else f.mnuZoomIn.PerformClick()
@@ -189,6 +193,7 @@ Public Class MapTests
             f.mnuAbortLoad.PerformClick()
             Harness.Pump(3000)
             Assert.True(h.Field("_moMapquest") Is Nothing)
+            Assert.False(f.atxMapStatus.Visible)
             Assert.Null(f.PictureBox1.Image)
 
             moSite.Server.Kill()
@@ -196,6 +201,7 @@ Public Class MapTests
             f.ListBox1.Items.Clear()
             Press(Keys.F5)
             Assert.True(Harness.WaitFor(Function() h.LogHas("Error:") AndAlso h.Field("_moMapquest") Is Nothing))
+            Assert.False(f.atxMapStatus.Visible)
             moSite.Start()
             Press(Keys.F5)
             WaitForMap(h)

@@ -11,7 +11,7 @@ namespace IxroVex.Utility
   /// <summary>
   /// Watches the application's messages for key presses of registered keys. Each instance adds
   /// itself as a message filter when created; KeyPressed carries the key code as an Int32 in
-  /// sender, and the key message still goes on to its window.
+  /// sender, and the key-down of a registered key is taken, so it does not reach its window.
   /// </summary>
   public class HotKeys : IMessageFilter
   {
@@ -48,8 +48,8 @@ namespace IxroVex.Utility
     }
 
     /// <summary>
-    /// Raises KeyPressed for WM_KEYDOWN of a registered key, whose virtual key is in WParam.
-    /// Always returns false, so no message is swallowed.
+    /// Raises KeyPressed for WM_KEYDOWN of a registered key, whose virtual key is in WParam, and
+    /// returns true to take it; every other message goes on (false).
     /// </summary>
     public bool PreFilterMessage(ref Message m)
     {
@@ -57,8 +57,12 @@ namespace IxroVex.Utility
       {
         int key = m.WParam.ToInt32();
         EventHandler handler = KeyPressed;
-        if (_keys.Contains(key) && handler != null)
-          handler(key, EventArgs.Empty);
+        if (_keys.Contains(key))
+        {
+          if (handler != null)
+            handler(key, EventArgs.Empty);
+          return true;
+        }
       }
       return false;
     }

@@ -44,8 +44,16 @@ Namespace Global.CALROVIO.Utils
             End Try
         End Function
 
+        ''' <summary>
+        ''' A failed write disconnects and is thrown on, so the next Send follows a new Connect.
+        ''' </summary>
         Public Sub Send(ByVal i_sText As String)
-            moWriter.Write(i_sText & vbCrLf)
+            Try
+                moWriter.Write(i_sText & vbCrLf)
+            Catch
+                Disconnect()
+                Throw
+            End Try
         End Sub
 
         Public Sub Disconnect()
