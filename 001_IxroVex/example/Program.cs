@@ -53,7 +53,7 @@ namespace IxroVex.Example
       WWAN_READY_STATE ready = new WWAN_READY_STATE();
       Show("GetReadyState", WirelessWAN.GetReadyState(parms, ready));
       Console.WriteLine("  state {0}, IMSI {1}, IMEI {2}, ISDN {3}", ready.State, ready.Imsi, ready.Imei,
-        string.Join(", ", ready.IsdnList).TrimEnd('\0'));
+        string.Join(", ", ready.IsdnList));
 
       string simId = "";
       Show("GetSIMID", WirelessWAN.GetSIMID(parms, ref simId));

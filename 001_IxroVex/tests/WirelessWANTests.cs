@@ -68,10 +68,7 @@ public class WirelessWANTests : IDisposable
     Assert.Equal(WWAN_READY_STATE_FLAGS.SMSSTORE | WWAN_READY_STATE_FLAGS.INITIALIZED, ready.State);
     Assert.Equal("001010123456789", ready.Imsi);
     Assert.Equal("490154203237518", ready.Imei);
-    // The whole 256-byte buffer is decoded, so the last number keeps the trailing NULs.
-    Assert.Equal(2, ready.IsdnList.Length);
-    Assert.Equal("+15550101", ready.IsdnList[0]);
-    Assert.Equal("+15550102" + new string('\0', 128 - 19), ready.IsdnList[1]);
+    Assert.Equal(new[] { "+15550101", "+15550102" }, ready.IsdnList);
 
     string id = "";
     Ok(WirelessWAN.GetSIMID(parms, ref id));

@@ -39,7 +39,7 @@ namespace IxroVex.Peripherals
 		public const int NDISUIO_NOTIFICATION_ADAPTER_ARRIVAL = 0x00000040;
 		public const int NDISUIO_NOTIFICATION_ADAPTER_REMOVAL = 0x00000080;
 		/// <summary>
-		/// The bit 0x100 is skipped in this set.
+		/// The bit 0x100 is NDISUIO_NOTIFICATION_MEDIA_SPECIFIC_NOTIFICATION, below.
 		/// </summary>
 		public const int NDISUIO_NOTIFICATION_LINK_SPEED_CHANGE = 0x00000200;
 		#endregion
@@ -50,10 +50,9 @@ namespace IxroVex.Peripherals
 		public const int IOCTL_NDISUIO_QUERY_OID_VALUE = 0x120804;
 
 		/// <summary>
-		/// This shares the value 0x40 with NDISUIO_NOTIFICATION_ADAPTER_ARRIVAL, so a mask holding
-		/// 0x40 cannot tell the two apart.
+		/// A notification bit of its own, between ADAPTER_REMOVAL and LINK_SPEED_CHANGE.
 		/// </summary>
-		public const int NDISUIO_NOTIFICATION_MEDIA_SPECIFIC_NOTIFICATION = 0x00000040;
+		public const int NDISUIO_NOTIFICATION_MEDIA_SPECIFIC_NOTIFICATION = 0x00000100;
 		#endregion
 
 		#region 802.11 NDISUIO Constants

@@ -32,9 +32,6 @@ namespace IxroVex.Power
     Resume   = 0x00400000,
     Reset    = 0x00800000,
     Preferred= 0x80000000,
-    /// <summary>
-    /// Zero sets no bit, so a mask test never finds it; compare for equality instead.
-    /// </summary>
-    UserIdle = 0x00000000
+    UserIdle = 0x01000000
   }
 }

@@ -132,15 +132,16 @@ namespace IxroVex.WWAN
 		/// </remarks>
 		public static void SetIndicationsListener(IndicationsListener listener)
 		{
-			// The old window is disposed before a new one is created, so at most one window ever
-			// holds a listener.
+			// The old registration is removed in native and its window disposed before a new one
+			// is created, so at most one window ever holds a listener.
 			if (myIndicationsWindow!=null)
 			{
+				SetIndicationsListenerNative(IntPtr.Zero);
 				myIndicationsWindow.Dispose();
 				myIndicationsWindow = null;
 			}
 
-			// A null listener only tears down the old window. Native is not called in that case.
+			// A null listener only removes the old registration and window.
 			if (listener!=null)
 			{
 				// The window must exist before its handle is passed to native, because native
@@ -238,10 +239,9 @@ namespace IxroVex.WWAN
 
 			rsInternal = (ReadyStateInternal)Marshalling.ByteToStruct(rsBytes, typeof(ReadyStateInternal));
 
-			// The whole buffer is decoded, not just the filled part, so the list is read as
-			// tab-separated UTF-16 text. For example, "A\tB" followed by zero bytes yields "A" and
-			// "B" plus the trailing zero characters.
-			string isdnList = Encoding.Unicode.GetString(isdns,0,isdns.Length);
+			// The list is read as tab-separated UTF-16 text up to its trailing zero bytes. For
+			// example, "A\tB" followed by zero bytes yields "A" and "B".
+			string isdnList = Encoding.Unicode.GetString(isdns,0,isdns.Length).TrimEnd('\0');
 			string[] elements = isdnList.Split(new char[] {'\t'});
 
 			readyState.State = (WWAN_READY_STATE_FLAGS) rsInternal.State;
