@@ -284,6 +284,7 @@ Public Class GALBERA_Main
         ShellExecuteEx(ei)
 
         LocalFree(ptrsFile)
+        LocalFree(ptrsArg)
     End Sub
     Private Sub GPSStop(ByVal sender As Object, ByVal e As EventArgs)
         GPSStop()
@@ -381,10 +382,12 @@ Public Class GALBERA_Main
                         If moMapquest Is Nothing Then
                             moMapquest = New MapquestMap()
                             ' The centre is recorded only if the request was accepted, so a
-                            ' refused request is tried again on the next fix.
+                            ' refused request is cleared and tried again on the next fix.
                             If moMapquest.RequestNewMapASync(oUpdatePos.Pos.Longitude_Decimal, oUpdatePos.Pos.Latitude_Decimal, moOptions.pnMapZoomLevel) Then
                                 pdCurrentMapLong = oUpdatePos.Pos.Longitude_Decimal
                                 pdCurrentMapLat = oUpdatePos.Pos.Latitude_Decimal
+                            Else
+                                moMapquest = Nothing
                             End If
                         End If
                     End If
@@ -400,11 +403,11 @@ Public Class GALBERA_Main
                 Case GALBERA_Options.eWAASState.eWAASState_Disable
                     AddDebug("Sending WAAS OFF")
                     moGPS.SendGpsMessage("$PSRF151,00*0e")
-                    moGPS.SendGpsMessage("$PNMRX114,0,0*xx")
+                    moGPS.SendGpsMessage(BuildGPSSentence("$PNMRX114,0,0"))
                 Case GALBERA_Options.eWAASState.eWAASState_Enable
                     AddDebug("Sending WAAS ON")
                     moGPS.SendGpsMessage("$PSRF151,01*0f")
-                    moGPS.SendGpsMessage("$PNMRX114,1,1*xx")
+                    moGPS.SendGpsMessage(BuildGPSSentence("$PNMRX114,1,1"))
             End Select
             mbolHaveSetWAAS = True
         End If
@@ -993,9 +996,9 @@ Public Class GALBERA_Main
         Select Case Me.penuCurrentExportType
             Case GALBERA_Options.eExportType.eExportType_File
                 If GeneralLib.IsWinCE() Then
-                    msExportFile = "\Flash Disk\" & "GPS-" & Format(Now, "yyyyMMddhhmmss") & ".txt"
+                    msExportFile = "\Flash Disk\" & "GPS-" & Format(Now, "yyyyMMddHHmmss") & ".txt"
                 Else
-                    msExportFile = "\Storage\" & "GPS-" & Format(Now, "yyyyMMddhhmmss") & ".txt"
+                    msExportFile = "\Storage\" & "GPS-" & Format(Now, "yyyyMMddHHmmss") & ".txt"
                 End If
             Case GALBERA_Options.eExportType.eExportType_TCP
                 ' Only drops an existing connection. ExportDataThread opens a new one when the
@@ -1007,9 +1010,9 @@ Public Class GALBERA_Main
                 Me.moServer = Nothing
             Case GALBERA_Options.eExportType.eExportType_FileKML
                 If GeneralLib.IsWinCE() Then
-                    msExportFile = "\Flash Disk\" & "GPS-" & Format(Now, "yyyyMMddhhmmss") & ".kml"
+                    msExportFile = "\Flash Disk\" & "GPS-" & Format(Now, "yyyyMMddHHmmss") & ".kml"
                 Else
-                    msExportFile = "\Storage\" & "GPS-" & Format(Now, "yyyyMMddhhmmss") & ".kml"
+                    msExportFile = "\Storage\" & "GPS-" & Format(Now, "yyyyMMddHHmmss") & ".kml"
                 End If
         End Select
     End Sub
@@ -1095,7 +1098,7 @@ Public Class GALBERA_Main
                 Me.moExportThread = Nothing
                 Exit Sub
             End Try
-            oFileWriter.WriteLine(Format(Now, "yyyyMMddhhmmss") & "," & Me.pdCurrentExportLong & "," & Me.pdCurrentExportLat & "," & Me.pdCurrentExportAlt)
+            oFileWriter.WriteLine(Format(Now, "yyyyMMddHHmmss") & "," & Me.pdCurrentExportLong & "," & Me.pdCurrentExportLat & "," & Me.pdCurrentExportAlt)
             oFileWriter.Close()
         ElseIf Me.penuCurrentExportType = GALBERA_Options.eExportType.eExportType_TCP Then
             If Me.moServer Is Nothing Then
@@ -1114,7 +1117,7 @@ Public Class GALBERA_Main
                 End If
             End If
             Try
-                Me.moServer.Send(Format(Now, "yyyyMMddhhmmss") & "," & Me.pdCurrentExportLong & "," & Me.pdCurrentExportLat & "," & Me.pdCurrentExportAlt)
+                Me.moServer.Send(Format(Now, "yyyyMMddHHmmss") & "," & Me.pdCurrentExportLong & "," & Me.pdCurrentExportLat & "," & Me.pdCurrentExportAlt)
             Catch ex As Exception
                 Dim updateDebug As New EventHandler(AddressOf AddDebug)
                 If Me.moInvoker IsNot Nothing Then Me.moInvoker.Invoke(updateDebug, Me, New UpdateDebug("ERR:" & ex.Message))
@@ -1143,7 +1146,7 @@ Public Class GALBERA_Main
             End Try
             If oFileWriterKML IsNot Nothing Then
                 oFileWriterKML.WriteLine("<Placemark>")
-                oFileWriterKML.WriteLine("<name>" & Format(Now, "yyyyMMddhhmmss") & "</name>")
+                oFileWriterKML.WriteLine("<name>" & Format(Now, "yyyyMMddHHmmss") & "</name>")
                 oFileWriterKML.WriteLine("<Point>")
                 oFileWriterKML.WriteLine("<coordinates>")
                 ' KML coordinates are ordered longitude, latitude, altitude.
@@ -1236,6 +1239,7 @@ Public Class GALBERA_Main
             ResetOffsets(bmpNew)
         End If
 
+        If moLargeMapBitmap IsNot Nothing Then moLargeMapBitmap.Dispose()
         moLargeMapBitmap = bmpNew
         DrawMapImage()
 
@@ -1263,6 +1267,7 @@ Public Class GALBERA_Main
 
         moMapquest = New MapquestMap()
         If moMapquest.RequestNewMapASync(txtLongitude.Text, txtLatitude.Text, CStr(moOptions.pnMapZoomLevel)) = False Then
+            moMapquest = Nothing
             Dim updateDebug As New EventHandler(AddressOf AddDebug)
             If moInvoker IsNot Nothing Then moInvoker.Invoke(updateDebug, Me, New UpdateDebug("Error refreshing map"))
         End If

@@ -437,11 +437,11 @@ Module GeneralLib
 
             If nEndLoc > 0 Then
 
-                nLen = nEndLoc - (nFieldLoc + ("[!" & i_sVariable).Length + 1)
+                nLen = nEndLoc - (nFieldLoc + ("[!" & i_sVariable).Length)
 
                 If nLen > 0 Then
 
-                    sLen = sFile.Substring(nFieldLoc + ("[!" & i_sVariable).Length, nLen)
+                    sLen = sFile.Substring(nFieldLoc + ("[!" & i_sVariable).Length - 1, nLen)
                     If IsNumeric(sLen) Then
 
                         nLen = CInt(sLen)
@@ -463,7 +463,7 @@ Module GeneralLib
 
                 sFile = sModHead & sValue & sModFoot
 
-                nFieldLoc = InStr(nEndLoc, sFile, "[!" & i_sVariable, CompareMethod.Binary)
+                nFieldLoc = InStr(nFieldLoc + sValue.Length, sFile, "[!" & i_sVariable, CompareMethod.Binary)
 
             Else
 

@@ -125,7 +125,7 @@ Public Class MapquestMap
             mowr = WebRequest.Create(pstrOpeningAddress)
             Dim owrReply As WebResponse = mowr.GetResponse()
 
-            If mbolAbort Then GoTo ExitSub
+            If mbolAbort Then owrReply.Close() : GoTo ExitSub
 
             '#--Loads the data in to the stream reader for retrieval in a string
             swrStreamWriter = New IO.StreamReader(owrReply.GetResponseStream())
@@ -154,7 +154,7 @@ Public Class MapquestMap
             mowr = WebRequest.Create(sBinaryData)
             Dim owrReplyMapBinary As WebResponse = mowr.GetResponse()
 
-            If mbolAbort Then GoTo ExitSub
+            If mbolAbort Then owrReplyMapBinary.Close() : GoTo ExitSub
 
             '#--Loads the data in to the binary reader
             sbrStreamMapReader = New IO.BinaryReader(owrReplyMapBinary.GetResponseStream())
@@ -174,6 +174,11 @@ Public Class MapquestMap
 
         Catch ex As Exception
 
+            ' Closing the readers closes their responses, and closing the writer releases the map
+            ' file.
+            If swrStreamWriter IsNot Nothing Then swrStreamWriter.Close()
+            If sbrStreamMapReader IsNot Nothing Then sbrStreamMapReader.Close()
+            If sbwStreamMapWriter IsNot Nothing Then sbwStreamMapWriter.Close()
             RaiseEvent MapLoadError(sMapLoc)
 
         End Try

@@ -132,7 +132,7 @@ Public Class JobTests
                 Assert.True(Harness.WaitFor(Function() h.ReceiverCount("$PSRF151,01*0f") = nStart))
             Next
             Assert.Equal(2, h.Log().FindAll(Function(s) s = "Sending WAAS ON").Count)
-            Assert.True(h.ReceiverCount("$PNMRX114,1,1*xx") > 0)
+            Assert.True(h.ReceiverCount("$PNMRX114,1,1*6D") > 0)
         End Using
     End Sub
 

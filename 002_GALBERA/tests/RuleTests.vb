@@ -18,6 +18,13 @@ Public Class RuleTests
     End Sub
 
     <Fact>
+    Public Sub ReplaceVariablePadsToTheFieldWidthAndReplacesEveryPlaceholder()
+        Assert.Equal("<007>", GeneralLib.ReplaceVariable("<[!N3]>", "N", "7", "0"c))
+        Assert.Equal("0000000042|42", GeneralLib.ReplaceVariable("[!N10]|[!N]", "N", "42", "0"c))
+        Assert.Equal("a,a", GeneralLib.ReplaceVariable("[!XY],[!XY]", "XY", "a", " "c))
+    End Sub
+
+    <Fact>
     Public Sub OptionsAreSavedAndLoadedWithDefaultsForWhatIsMissing()
         Using h As New Harness()
             Dim oDefaults As New GALBERA_Options()
