@@ -219,7 +219,7 @@ namespace IxroVex.WWAN
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
 			// The wait handle travels as a 32-bit integer inside the request struct, which assumes
 			// handles fit in 32 bits on this platform.
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			ReadyStateInternal rsInternal = new ReadyStateInternal();
@@ -264,7 +264,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The PIN state object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			PinStateInternal pinStateInternal = new PinStateInternal();
@@ -303,7 +303,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The set PIN object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			SetPinInternal setPinInternal = new SetPinInternal();
@@ -341,7 +341,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The ID object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parameters.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parameters.hWaitForAsyncCompletion.ToInt32();
 			byte[] requestBytes = Marshalling.StructToByte(paramsInternal);
 
 			// Capacity 32 matches the size argument in the call below, so native cannot be told it
@@ -377,7 +377,7 @@ namespace IxroVex.WWAN
 			int arrayBufferSize = 20 * Marshalling.Sizeof(new RegProviderInternal());
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			ProviderListInternal providerListInternal = new ProviderListInternal();
@@ -424,7 +424,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The registration object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			RegistrationInternal registrationInternal = new RegistrationInternal();
@@ -468,7 +468,7 @@ namespace IxroVex.WWAN
 				registration.Provider = new WWAN_PROVIDER();
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			RegistrationInternal registrationInternal = new RegistrationInternal();
@@ -502,7 +502,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The packet service object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			PacketServiceInternal packetServiceInternal = new PacketServiceInternal();
@@ -536,7 +536,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The signal state object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			// The public signal-state object is marshalled directly, without an internal copy, so
@@ -574,7 +574,7 @@ namespace IxroVex.WWAN
 			int arrayBufferSize = ContextList.ContextList.Length * Marshalling.Sizeof(new ContextInternal());
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			ContextListInternal contextListInternal = new ContextListInternal();
@@ -661,7 +661,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The SMS read response object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			SmsReadRequestInternal readRequestInternal = new SmsReadRequestInternal();
@@ -694,9 +694,7 @@ namespace IxroVex.WWAN
 			// stay in the string.
 			readResult.Address = readResultInternal.Address.Trim(new char[] {' '});
 			readResult.MsgFlags = (WWAN_SMS_MSG_FLAGS)readResultInternal.MsgFlags;
-			// The priority goes through int before the enum cast, so the enum's underlying type is
-			// int.
-			readResult.Priority = (WWAN_SMS_PRIORITY)(int)readResultInternal.Priority;
+			readResult.Priority = (WWAN_SMS_PRIORITY)readResultInternal.Priority;
 			// MessageData is sized from MsgSize as reported by native. The copy below requires
 			// MsgSize to be no more than 576, the length of msg.
 			readResult.MessageData = new byte[readResultInternal.MsgSize];
@@ -714,7 +712,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The request parameters object must not be null.");
 			
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			// The location is passed by reference straight to native, without an internal struct
@@ -741,7 +739,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The SMS semd request object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			SmsSendRequestInternal smsSendInternal = new SmsSendRequestInternal();
@@ -779,7 +777,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The SMS configuration object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			SmsConfigInternal configInternal = new SmsConfigInternal();
@@ -818,7 +816,7 @@ namespace IxroVex.WWAN
 				throw new ArgumentNullException("The SMS configuration object must not be null.");
 
 			RequestParametersInternal paramsInternal = new RequestParametersInternal();
-			paramsInternal.hWaitForAsyncCompletion = ((System.IntPtr)parms.hWaitForAsyncCompletion).ToInt32();
+			paramsInternal.hWaitForAsyncCompletion = parms.hWaitForAsyncCompletion.ToInt32();
 			byte[] paramsBytes = Marshalling.StructToByte(paramsInternal);
 
 			SmsConfigInternal configInternal = new SmsConfigInternal();

@@ -1,17 +1,19 @@
 #region Namespaces
 
+using System;
 
 #endregion
 
 namespace IxroVex.Windows.Forms
 {
-  #region Delegates
+  #region Nested Types
 
   /// <summary>
-  /// Receives screen orientation changes.
+  /// Passed with each screen orientation change; it carries no data. (OrientationChangedEventArgs.cs holds its delegate.)
   /// </summary>
-  public delegate void OrientationChangedEventHandler(object sender,
-    OrientationChangedEventArgs e);
+  public class OrientationChangedEventArgs : EventArgs
+  {
+  }
 
   #endregion
 }
