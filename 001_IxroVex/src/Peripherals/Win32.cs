@@ -262,10 +262,7 @@ namespace IxroVex.Peripherals
 		internal static readonly int SDMMC_POWER_IOCTL_SET_SOCKET_ENABLE = Utility.Win32.CtlCode(TEK_CTL_CODE_FILE_DEVICE_SDMMC, 2048, 0, 0);
 		internal static readonly int SDMMC_POWER_IOCTL_GET_SOCKET_ENABLE = Utility.Win32.CtlCode(TEK_CTL_CODE_FILE_DEVICE_SDMMC, 2049, 0, 0);
 
-		/// <summary>
-		/// 0xC0000000 is GENERIC_READ combined with GENERIC_WRITE.
-		/// </summary>
-		internal static readonly Utility.Win32.ACCESS_RIGHTS ReadWriteAccess = (Utility.Win32.ACCESS_RIGHTS)0xC0000000;
+		internal static readonly Utility.Win32.ACCESS_RIGHTS ReadWriteAccess = Utility.Win32.ACCESS_RIGHTS.GENERIC_READ | Utility.Win32.ACCESS_RIGHTS.GENERIC_WRITE;
 
 		internal static readonly Utility.Win32.CREATION_DISPOSITION OpenExisting = Utility.Win32.CREATION_DISPOSITION.OPEN_EXISTING;
 
