@@ -9,7 +9,7 @@ namespace IxroVex.Windows.Forms
   #region Nested Types
 
   /// <summary>
-  /// Passed with each screen orientation change; it carries no data. (OrientationChangedEventArgs.cs holds its delegate.)
+  /// Passed with each screen orientation change; it carries no data.
   /// </summary>
   public class OrientationChangedEventArgs : EventArgs
   {
