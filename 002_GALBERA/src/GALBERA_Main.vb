@@ -259,9 +259,9 @@ Public Class GALBERA_Main
         Dim ei As ShellExecuteInfo = New ShellExecuteInfo
         ' 60 is the byte size of ShellExecuteInfo with its 15 fields of 4 bytes each, as on a
         ' 32-bit device.
-        ei.cbSize = UInt32.Parse(60.ToString)
-        ei.dwHotKey = UInt32.Parse(0.ToString)
-        ei.fMask = UInt32.Parse(0.ToString)
+        ei.cbSize = 60
+        ei.dwHotKey = 0
+        ei.fMask = 0
         ei.hIcon = IntPtr.Zero
         ei.hInstApp = IntPtr.Zero
         ei.hProcess = IntPtr.Zero
@@ -1234,8 +1234,8 @@ Public Class GALBERA_Main
         If Me.moLargeMapBitmap Is Nothing Then
             ' One quarter of the extra width beyond the picture box, one step per zoom index. For
             ' example, (600 - 200) / 4 = 100.
-            mdZoomDeltaX = (bmpNew.Width - Me.PictureBox1.Width) / 4
-            mdZoomDeltaY = (bmpNew.Height - Me.PictureBox1.Height) / 4
+            mdZoomDeltaX = (bmpNew.Width - Me.PictureBox1.Width) / kMaxZoomIndex
+            mdZoomDeltaY = (bmpNew.Height - Me.PictureBox1.Height) / kMaxZoomIndex
             ResetOffsets(bmpNew)
         End If
 
@@ -1436,8 +1436,7 @@ Public Class GALBERA_Main
     ''' The command must not already contain "*", because the checksum stops at the first one.
     ''' </summary>
     Function BuildGPSSentence(ByVal i_sCommand As String) As String
-        Dim sSend As String = i_sCommand & "*" & GetChecksum(i_sCommand)
-        Return sSend
+        Return i_sCommand & "*" & GetChecksum(i_sCommand)
     End Function
     ''' <summary>
     ''' The checksum is the XOR of every character after "$" and before "*", written as two hex
