@@ -7,7 +7,7 @@ Partial Class GALBERA_Main
 
     Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
     Friend WithEvents Button2 As System.Windows.Forms.Button
-    Friend WithEvents atxMapStatus As System.Windows.Forms.ProgressBar
+    Friend WithEvents prgMapStatus As System.Windows.Forms.ProgressBar
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents pnMap As System.Windows.Forms.Panel
     Friend WithEvents pnDebug As System.Windows.Forms.Panel
@@ -89,7 +89,7 @@ Partial Class GALBERA_Main
     Private Sub InitializeComponent()
         Me.ListBox1 = New System.Windows.Forms.ListBox
         Me.Button2 = New System.Windows.Forms.Button
-        Me.atxMapStatus = New System.Windows.Forms.ProgressBar
+        Me.prgMapStatus = New System.Windows.Forms.ProgressBar
         Me.PictureBox1 = New System.Windows.Forms.PictureBox
         Me.pnMap = New System.Windows.Forms.Panel
         Me.pnDebug = New System.Windows.Forms.Panel
@@ -177,12 +177,12 @@ Partial Class GALBERA_Main
         Me.Button2.Text = "Debug"
         Me.Button2.Visible = False
         '
-        'atxMapStatus
+        'prgMapStatus
         '
-        Me.atxMapStatus.Location = New System.Drawing.Point(18, 108)
-        Me.atxMapStatus.Maximum = 29
-        Me.atxMapStatus.Size = New System.Drawing.Size(186, 10)
-        Me.atxMapStatus.Visible = False
+        Me.prgMapStatus.Location = New System.Drawing.Point(18, 108)
+        Me.prgMapStatus.Maximum = 29
+        Me.prgMapStatus.Size = New System.Drawing.Size(186, 10)
+        Me.prgMapStatus.Visible = False
         '
         'PictureBox1
         '
@@ -192,7 +192,7 @@ Partial Class GALBERA_Main
         'pnMap
         '
         Me.pnMap.Controls.Add(Me.PictureBox1)
-        Me.pnMap.Controls.Add(Me.atxMapStatus)
+        Me.pnMap.Controls.Add(Me.prgMapStatus)
         Me.pnMap.Location = New System.Drawing.Point(8, 66)
         Me.pnMap.Size = New System.Drawing.Size(232, 154)
         '

@@ -952,9 +952,9 @@ Public Class GALBERA_Main
         Me.PictureBox1.Width = PictureBox1.Parent.Width
         Me.PictureBox1.Height = PictureBox1.Parent.Height
 
-        Me.atxMapStatus.Left = 0
-        Me.atxMapStatus.Top = Me.atxMapStatus.Parent.Height - Me.atxMapStatus.Height
-        Me.atxMapStatus.Width = Me.atxMapStatus.Parent.Width
+        Me.prgMapStatus.Left = 0
+        Me.prgMapStatus.Top = Me.prgMapStatus.Parent.Height - Me.prgMapStatus.Height
+        Me.prgMapStatus.Width = Me.prgMapStatus.Parent.Width
 
     End Sub
     ''' <summary>
@@ -1197,24 +1197,24 @@ Public Class GALBERA_Main
         Me.moMapTiming = New FreqTimer()
         Me.moMapTiming.Reset()
 
-        Me.atxMapStatus.Value = Me.atxMapStatus.Minimum
-        Me.atxMapStatus.Visible = True
-        Me.atxMapStatus.BringToFront()
+        Me.prgMapStatus.Value = Me.prgMapStatus.Minimum
+        Me.prgMapStatus.Visible = True
+        Me.prgMapStatus.BringToFront()
     End Sub
     Private Sub EventMapRetrieveStop(ByVal sender As Object, ByVal obj As EventArgs)
-        Me.atxMapStatus.Visible = False
+        Me.prgMapStatus.Visible = False
         AddDebug("Map Load Time: " & Me.moMapTiming.GetElapseTime)
-        Me.atxMapStatus.Visible = False
+        Me.prgMapStatus.Visible = False
         Me.moMapTiming = Nothing
         ' Clearing the request lets automatic or manual refresh start the next map.
         Me.moMapquest = Nothing
     End Sub
     Private Sub EventMapUpdatePing(ByVal sender As Object, ByVal obj As EventArgs)
         ' The progress bar wraps back to Minimum after Maximum, so it cycles while a load runs.
-        If Me.atxMapStatus.Value >= Me.atxMapStatus.Maximum Then
-            Me.atxMapStatus.Value = Me.atxMapStatus.Minimum
+        If Me.prgMapStatus.Value >= Me.prgMapStatus.Maximum Then
+            Me.prgMapStatus.Value = Me.prgMapStatus.Minimum
         Else
-            Me.atxMapStatus.Value += 1
+            Me.prgMapStatus.Value += 1
         End If
     End Sub
     Private Sub RefreshMap(ByVal sender As Object, ByVal map As EventArgs)

@@ -99,11 +99,11 @@ Public Class MapTests
         Using h As New Harness()
             Harness.SaveOptions(Sub(o) o.pbolAutoMap = True)
             Dim f As GALBERA_Main = OpenMapView(h)
-            Assert.True(Harness.WaitFor(Function() f.atxMapStatus.Visible))
-            Assert.True(f.ClientRectangle.Contains(f.RectangleToClient(f.atxMapStatus.RectangleToScreen(f.atxMapStatus.ClientRectangle))))
-            f.atxMapStatus.Value = f.atxMapStatus.Maximum
-            Assert.True(Harness.WaitFor(Function() f.atxMapStatus.Value = f.atxMapStatus.Minimum))
-            Assert.True(Harness.WaitFor(Function() h.LogHas("Map Load Time") AndAlso Not f.atxMapStatus.Visible))
+            Assert.True(Harness.WaitFor(Function() f.prgMapStatus.Visible))
+            Assert.True(f.ClientRectangle.Contains(f.RectangleToClient(f.prgMapStatus.RectangleToScreen(f.prgMapStatus.ClientRectangle))))
+            f.prgMapStatus.Value = f.prgMapStatus.Maximum
+            Assert.True(Harness.WaitFor(Function() f.prgMapStatus.Value = f.prgMapStatus.Minimum))
+            Assert.True(Harness.WaitFor(Function() h.LogHas("Map Load Time") AndAlso Not f.prgMapStatus.Visible))
             Assert.NotNull(f.PictureBox1.Image)
             Assert.True(Harness.WaitFor(Function() moSite.Got("map.gif") >= 2))
         End Using
@@ -193,7 +193,7 @@ Public Class MapTests
             f.mnuAbortLoad.PerformClick()
             Harness.Pump(3000)
             Assert.True(h.Field("_moMapquest") Is Nothing)
-            Assert.False(f.atxMapStatus.Visible)
+            Assert.False(f.prgMapStatus.Visible)
             Assert.Null(f.PictureBox1.Image)
 
             moSite.Server.Kill()
@@ -201,7 +201,7 @@ Public Class MapTests
             f.ListBox1.Items.Clear()
             Press(Keys.F5)
             Assert.True(Harness.WaitFor(Function() h.LogHas("Error:") AndAlso h.Field("_moMapquest") Is Nothing))
-            Assert.False(f.atxMapStatus.Visible)
+            Assert.False(f.prgMapStatus.Visible)
             moSite.Start()
             Press(Keys.F5)
             WaitForMap(h)
