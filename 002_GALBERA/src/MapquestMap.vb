@@ -99,25 +99,25 @@ Public Class MapquestMap
         Dim sMapLoc As String = "\map.gif"
         Dim nPos As Integer
         Dim nEndPos As Integer
-        Dim swrStreamWriter As IO.StreamReader
+        Dim swrStreamReader As IO.StreamReader
         Dim sSearchData As String
-        Dim sBinaryData As String
+        Dim sMapAddress As String
         Dim sbrStreamMapReader As IO.BinaryReader
         Dim sbwStreamMapWriter As IO.BinaryWriter
-        Dim oIterator As Integer
+        Dim nIterator As Integer
 
         Try
 
             '#--Find a name for the file.
             sMapLoc = "\map_" & Format(Now, "yyyyMMddhhmmss") & ".gif"
 
-            oIterator = 0
+            nIterator = 0
             ' A numeric suffix is added until the name is unused, so a map is never written over
             ' an existing file.
             Do While IO.File.Exists(sMapLoc)
 
-                oIterator += 1
-                sMapLoc = "\map_" & Format(Now, "yyyyMMddhhmmss") & "_" & oIterator & ".gif"
+                nIterator += 1
+                sMapLoc = "\map_" & Format(Now, "yyyyMMddhhmmss") & "_" & nIterator & ".gif"
 
             Loop
 
@@ -128,11 +128,11 @@ Public Class MapquestMap
             If mbolAbort Then owrReply.Close() : GoTo ExitSub
 
             '#--Loads the data in to the stream reader for retrieval in a string
-            swrStreamWriter = New IO.StreamReader(owrReply.GetResponseStream())
+            swrStreamReader = New IO.StreamReader(owrReply.GetResponseStream())
 
             '#--Puts the mapquest site information string into memory
-            sSearchData = swrStreamWriter.ReadToEnd()
-            swrStreamWriter.Close()
+            sSearchData = swrStreamReader.ReadToEnd()
+            swrStreamReader.Close()
             owrReply.Close()
 
             '#--Finds the url we want out of the string
@@ -147,11 +147,11 @@ Public Class MapquestMap
             End If
 
             nEndPos = InStr(nPos, sSearchData, """", CompareMethod.Binary)
-            sBinaryData = sSearchData.Substring(nPos - 1, nEndPos - nPos)
+            sMapAddress = sSearchData.Substring(nPos - 1, nEndPos - nPos)
 
             '#--Retrieve binary data of the map
             '#--create new WebRequest of this map.gif
-            mowr = WebRequest.Create(sBinaryData)
+            mowr = WebRequest.Create(sMapAddress)
             Dim owrReplyMapBinary As WebResponse = mowr.GetResponse()
 
             If mbolAbort Then owrReplyMapBinary.Close() : GoTo ExitSub
@@ -176,7 +176,7 @@ Public Class MapquestMap
 
             ' Closing the readers closes their responses, and closing the writer releases the map
             ' file.
-            If swrStreamWriter IsNot Nothing Then swrStreamWriter.Close()
+            If swrStreamReader IsNot Nothing Then swrStreamReader.Close()
             If sbrStreamMapReader IsNot Nothing Then sbrStreamMapReader.Close()
             If sbwStreamMapWriter IsNot Nothing Then sbwStreamMapWriter.Close()
             RaiseEvent MapLoadError(sMapLoc)
